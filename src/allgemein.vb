@@ -179,6 +179,10 @@ Module allgemein
 
     Sub start_04()
 
+        ' Countdown bis zum automatischen Backup
+        Dim x_sql_backup As New Class_sql_backup
+        x_sql_backup.start()
+
         start_10()
 
     End Sub
@@ -811,7 +815,9 @@ Module allgemein
         Dim dtx As New DataTable
         Try
 
-            dtx = Class_h_db_sql_server.list_tables_with_size(vserver, vinstance, vdatabase, vSQL_User, vSQL_pwd)
+            If dt_database_tables.Select("Server = '" & Replace(vserver, "'", "''") & "' AND Datenbank = '" & Replace(vdatabase, "'", "''") & "'").Length = 0 Then
+                dtx = Class_h_db_sql_server.list_tables_with_size(vserver, vinstance, vdatabase, vSQL_User, vSQL_pwd)
+            End If
 
             For rx As Integer = 0 To dtx.Rows.Count - 1
                 ' Only tables are kept; views and objects owned by sys are left out.
