@@ -10,7 +10,8 @@ Public Class Class_h_Form
     End Function
 
     ''' <summary>
-    ''' The reverse of dt_load: the controls into the row; an empty TextBox gives an empty cell.
+    ''' The reverse of dt_load: the controls into the row. An empty TextBox empties a text cell and
+    ''' leaves any other cell (such as the ID of a new row) as it is.
     ''' </summary>
     Public Shared Function dt_save(ByVal xform As Form, ByVal xdt As DataTable, ByVal xrow As Integer, ByVal xausnahmen As String, ByVal xsilent As Boolean, ByVal xcaption As String, ByRef xerror As String) As Boolean
         Return dt_form(xform, xdt, xrow, xausnahmen, xsilent, xcaption, xerror, False)
@@ -31,10 +32,10 @@ Public Class Class_h_Form
                     ElseIf TypeOf ctrl Is TextBox Then
                         If xladen Then
                             ctrl.Text = h_db.nz(xdt, xrow, col.ColumnName, "").ToString
-                        ElseIf ctrl.Text = "" Then
-                            row(col) = DBNull.Value
-                        Else
+                        ElseIf ctrl.Text <> "" Then
                             row(col) = ctrl.Text
+                        ElseIf col.DataType Is GetType(String) Then
+                            row(col) = DBNull.Value
                         End If
                     End If
                 End If

@@ -43,6 +43,8 @@ Public Class h
             mail.Subject = xsubject
             mail.IsBodyHtml = xhtml
             mail.Body = xbody
+            ' UTF-8 goes out base64-encoded, in short lines: the HTML report is one long line
+            mail.BodyEncoding = Text.Encoding.UTF8
             If xerror Then mail.Priority = MailPriority.High
 
             Dim smtp As New SmtpClient(CStr(h_db.nz(dt_einstellungen, 0, "SMTP_Server", "")), CInt(h_db.nz(dt_einstellungen, 0, "SMTP_Server_Port", 25)))
