@@ -92,10 +92,10 @@ Module Hilfe
     End Function
 
     ''' <summary>
-    ''' The test databases sqlb_shop (kunden, artikel with an index) and sqlb_lager (bestand).
+    ''' The test databases sqlb_shop (sqlb_kunden, artikel with an index) and sqlb_lager (bestand).
     ''' </summary>
     Sub mariadb_testdaten()
-        Assert.Equal(0, ausfuehren("mariadb", "-e ""create database if not exists sqlb_shop; create table if not exists sqlb_shop.kunden (id int primary key, name varchar(50)); replace into sqlb_shop.kunden values (1, 'Meier'), (2, 'Huber'); create table if not exists sqlb_shop.artikel (id int primary key, text varchar(200), key (text)); create database if not exists sqlb_lager; create table if not exists sqlb_lager.bestand (id int, menge int);""", Path.GetTempPath(), 60))
+        Assert.Equal(0, ausfuehren("mariadb", "-e ""create database if not exists sqlb_shop; create table if not exists sqlb_shop.sqlb_kunden (id int primary key, name varchar(50)); replace into sqlb_shop.sqlb_kunden values (1, 'Meier'), (2, 'Huber'); create table if not exists sqlb_shop.artikel (id int primary key, text varchar(200), key (text)); create database if not exists sqlb_lager; create table if not exists sqlb_lager.bestand (id int, menge int);""", Path.GetTempPath(), 60))
     End Sub
 
     ''' <summary>

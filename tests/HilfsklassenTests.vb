@@ -12,7 +12,7 @@ Public Class HilfsklassenTests
                Assert.Equal("SIMPLE", Class_h_db_sql_server.RecoveryModel("localhost", "", "sqlb_shop", "", ""))
                Assert.Equal("", Class_h_db_sql_server.RecoveryModel("localhost", "", "sqlb_fehlt", "", ""))
                Assert.True(Class_h_db_sql_server.log_size("localhost", "", "sqlb_shop", "", "") > 0)
-               Dim v_kunden As DataRow = Class_h_db_sql_server.list_tables_with_size("localhost", "", "sqlb_shop", "", "").Select("TABLE_NAME = 'kunden'")(0)
+               Dim v_kunden As DataRow = Class_h_db_sql_server.list_tables_with_size("localhost", "", "sqlb_shop", "", "").Select("TABLE_NAME = 'sqlb_kunden'")(0)
                Assert.Equal("TABLE|localhost|sqlb_shop", v_kunden("TABLE_TYPE") & "|" & v_kunden("Server") & "|" & v_kunden("Datenbank"))
                Assert.True(v_kunden("Data") > 0)
                Assert.Matches("^\d+\.\d\d MB$", Class_h_db_sql_server.list_db_info("localhost", "", "sqlb_shop", "", "").Rows(0)("db_size"))

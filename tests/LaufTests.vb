@@ -59,7 +59,7 @@ Public Class LaufTests
         Next
         Assert.False(File.Exists(Path.Combine(v_alle, "localhost_sqlb_shop_20200101_0000.bak")))
         Assert.True(File.Exists(Path.Combine(v_alle, "localhost_sqlb_shop_29991231_0000.bak")))
-        Assert.Contains("CREATE TABLE `kunden`", File.ReadAllText(Path.Combine(v_dir, "einzeln", "sqlb_shop.bak")))
+        Assert.Contains("CREATE TABLE `sqlb_kunden`", File.ReadAllText(Path.Combine(v_dir, "einzeln", "sqlb_shop.bak")))
         Assert.False(File.Exists(Path.Combine(v_dir, "einzeln", "sqlb_lager.bak")))
 
         ' one entry per database, the row with the missing folder among them
@@ -69,7 +69,8 @@ Public Class LaufTests
         Assert.Contains("Subject: SQL Backup: FEHLER", v_mail)
         Assert.Contains("Fehler: Ungültiges Verzeichnis '" & v_dir & "/fehlt\' (Eintrag 2)", v_mail)
         Assert.Matches("sqlb_shop \(0\.\d\d MB / Log: \d+\.\d\d MB / RecoveryModel: SIMPLE\)", v_mail)
-        Assert.Matches("kunden  \d+kB \(Data \d+kB / Index 0kB\)", v_mail)
+        ' the sizes of sqlb_shop's tables once under each of its three rows
+        Assert.Equal(3, Regex.Matches(v_mail, "sqlb_kunden  \d+kB \(Data \d+kB / Index 0kB\)").Count)
     End Sub
 
     <Fact>
