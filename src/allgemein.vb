@@ -405,7 +405,8 @@ Module allgemein
                         dt_backup.Rows(r)("message") = "Verbindung zu SQL-Server fehlgeschlagen: " & Err.Description & ")"
                         dt_backup.AcceptChanges()
                         cn.Close()
-                        Exit Sub
+                        ' The other entries are still expanded.
+                        Continue For
 
                     End Try
 
@@ -497,15 +498,20 @@ Module allgemein
                             dt_backup.Rows(r)("message") = "Ermitteln der Datenbanken fehlgeschlagen : " & Err.Description & ")"
                             dt_backup.AcceptChanges()
                             cn.Close()
+                            ' The template stays with its error, so the event log and the mail
+                            ' report it.
+                            Continue For
 
                         End Try
 
 
                         ' The ALL row is only a template. Once its databases have been added it is
                         ' deleted, and AcceptChanges makes the removal final so the row no longer
-                        ' appears in dt_backup.
+                        ' appears in dt_backup. The next row moves up to index r and is looked at
+                        ' next.
                         dt_backup.Rows(r).Delete()
                         dt_backup.AcceptChanges()
+                        r -= 1
 
                     Catch ex As Exception
                         ' SQL-Server nicht verbunden.

@@ -101,6 +101,19 @@ Public Class LaufTests
         Assert.StartsWith("True: Backup fehlgeschlagen: ", v_msg(7))
         Assert.Equal("False: ", v_msg(8))
         Assert.True(File.Exists(Path.Combine(Path.GetDirectoryName(v_datei), "sqlb_shop.bak")))
+
+        ' "all" entries after one whose server is unreachable, and two in a row, are all expanded
+        v_datei = einstellungen_neu("insert into backup (ID, active, server, Database, Backup_Folder) values (1, 1, 'nichtda.invalid', 'all', '{dir}'), (2, 1, 'localhost', 'all', '{dir}/a'), (3, 1, 'localhost', 'all', '{dir}/b')")
+        Ui(Sub()
+               verbinden(v_datei)
+               Assert.True(New Class_sql_backup().dt_backup_create())
+               backup_all_fill()
+               Dim v_anzahl As Integer = Class_h_db_sql_server.list_db("localhost", "", "", "", "").Rows.Count
+               Assert.StartsWith("True: Verbindung zu SQL-Server fehlgeschlagen: ", dt_backup.Select("ID = 1")(0)("error") & ": " & dt_backup.Select("ID = 1")(0)("message"))
+               Assert.Equal(v_anzahl, dt_backup.Select("Backup_Folder LIKE '*/a' AND ID IS NULL").Length)
+               Assert.Equal(v_anzahl, dt_backup.Select("Backup_Folder LIKE '*/b' AND ID IS NULL").Length)
+               Assert.Equal(1 + 2 * v_anzahl, dt_backup.Rows.Count)
+           End Sub)
     End Sub
 
     <Fact>
