@@ -68,7 +68,7 @@ Public Class Class_h_db_sql_server
             xview = New DataView()
             xview.Table = xtable
 
-            xview.RowFilter = "[Database Name] ='" & xdb & "'"
+            xview.RowFilter = "[Database Name] ='" & Replace(xdb, "'", "''") & "'"
             ' Only one exact match is accepted; zero or several matching rows leave the result at
             ' -1.
             If xview.Count = 1 Then

@@ -1123,7 +1123,7 @@ Module allgemein
                     dv.Table = dt_database_tables
                     ' Selects the table rows collected in backup_01 whose Server and Datenbank
                     ' match this row.
-                    dv.RowFilter = "Server = '" & row("server") & "' AND Datenbank = '" & row("database") & "'"
+                    dv.RowFilter = "Server = '" & Replace(row("server").ToString, "'", "''") & "' AND Datenbank = '" & Replace(row("database").ToString, "'", "''") & "'"
                     ' Largest tables first, so the entries shown below are the biggest ones.
                     dv.Sort = "size DESC"
                     If dv.Count > 0 Then
