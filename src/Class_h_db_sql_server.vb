@@ -459,9 +459,10 @@ Public Class Class_h_db_sql_server
             xtable_source.Columns.Add(xcolumn)
 
             For i = 0 To xtable_source.Rows.Count - 1
-                ' Only base tables not owned by sys are sized.
+                ' Only base tables not owned by sys are sized, each by its name with its schema,
+                ' such as [dbo].[Kunden].
                 If xtable_source.Rows(i).Item("TABLE_TYPE") = "TABLE" AndAlso xtable_source.Rows(i).Item("TABLE_OWNER") <> "sys" Then
-                    xtable_result = table_size(xserver, xinstance, xdb, xtable_source.Rows(i).Item("TABLE_NAME"), xuser, xpwd)
+                    xtable_result = table_size(xserver, xinstance, xdb, "[" & Replace(xtable_source.Rows(i).Item("TABLE_OWNER"), "]", "]]") & "].[" & Replace(xtable_source.Rows(i).Item("TABLE_NAME"), "]", "]]") & "]", xuser, xpwd)
                     ' "server" reaches the "Server" column because DataRow name lookup falls back
                     ' to a case-insensitive match.
                     xtable_source.Rows(i).Item("server") = xserver

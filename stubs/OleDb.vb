@@ -156,6 +156,11 @@ Namespace Global.System.Data.OleDb
                 ' SQLite bindet namenlose Parameter in ihrer Reihenfolge an die ?
                 If Connection.maria IsNot Nothing Then dp.ParameterName = p.Key
                 dp.Value = p.Value
+                ' sp_spaceused: von [schema].[tabelle] zaehlt die Tabelle, MariaDB kennt nur das Schema der Datenbank
+                If Connection.maria IsNot Nothing AndAlso LCase(Trim(CommandText)) = "sp_spaceused" Then
+                    Dim m As Match = Regex.Match(CStr(p.Value), "(?:^|\.)(?:\[((?:[^\]]|\]\])*)\]|([^.]*))$")
+                    dp.Value = If(m.Groups(1).Success, m.Groups(1).Value.Replace("]]", "]"), m.Groups(2).Value)
+                End If
                 c.Parameters.Add(dp)
             Next
             Return c
