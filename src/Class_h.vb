@@ -135,17 +135,19 @@ Public Class Class_h
         Return v_result
     End Function
     ''' <summary>
-    ''' Rewrites the whole file with the drucker entry set to xwert_neu, adding it when absent.
-    ''' Lines without "=" are dropped, and keys and values are written lowercase.
+    ''' Rewrites the whole file with the xeintrag entry set to xwert_neu, adding it when absent.
+    ''' Lines without "=" are dropped, and keys and values are written lowercase. True once the file
+    ''' is written.
     ''' </summary>
     Public Shared Function ini_schreiben(ByVal xdatei As String, ByVal xeintrag As String, ByVal xwert_neu As String) As Boolean
         Dim v_results As Boolean = False
         Dim v_value As String = ""
+        Dim my_filestream As System.IO.FileStream = Nothing
         Try
             Dim v_zeile As String
             ' The file is recreated only after every line has been parsed, so a key that is not a
             ' valid XML name aborts before anything is written.
-            Dim my_filestream As New System.IO.FileStream(xdatei, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
+            my_filestream = New System.IO.FileStream(xdatei, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
             Dim streamreader As New System.IO.StreamReader(my_filestream, System.Text.Encoding.Default)
             xeintrag = LCase(xeintrag)
             Dim xdoc As New Xml.XmlDocument
@@ -165,7 +167,7 @@ Public Class Class_h
                     'eintrag
                     v_value = LCase(Trim(Left(v_zeile, v_pos - 1)))
                     xattrib = xdoc.CreateNode(Xml.XmlNodeType.Attribute, v_value, "")
-                    If v_value = "drucker" Then
+                    If v_value = xeintrag Then
                         v_value = xwert_neu
                         v_w = True
                     Else
@@ -181,7 +183,7 @@ Public Class Class_h
             Loop
 
             If v_w = False Then
-                xattrib = xdoc.CreateNode(Xml.XmlNodeType.Attribute, "drucker", "")
+                xattrib = xdoc.CreateNode(Xml.XmlNodeType.Attribute, xeintrag, "")
                 xattrib.Value = xwert_neu
                 xparent.Attributes.Append(xattrib)
             End If
@@ -202,9 +204,10 @@ Public Class Class_h
             Next
             v_streamwriter.Close()
             my_filestream.Close()
-
+            v_results = True
 
         Catch ex As Exception
+            If my_filestream IsNot Nothing Then my_filestream.Close()
         End Try
 
         Return v_results

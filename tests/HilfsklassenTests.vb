@@ -33,6 +33,14 @@ Public Class HilfsklassenTests
     End Sub
 
     <Fact>
+    Sub Ini_Eintrag_schreiben_meldet_Erfolg_und_aendert_den_genannten_Eintrag()
+        Dim v_datei As String = Path.Combine(ordner_neu(), "test.ini")
+        File.WriteAllText(v_datei, "drucker=Laser1" & vbCrLf & "port = 25" & vbCrLf)
+        Assert.True(Class_h.ini_schreiben(v_datei, "Port", "8080"))
+        Assert.Equal("8080|laser1", Class_h.ini_einlesen(v_datei, "port") & "|" & Class_h.ini_einlesen(v_datei, "drucker"))
+    End Sub
+
+    <Fact>
     Sub Dauer_als_Text()
         Assert.Equal("45 Sek.", h_datum.sekunden_text(45))
         Assert.Equal("1 Min. 36 Sek.", h_datum.sekunden_text(96))
