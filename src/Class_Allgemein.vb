@@ -27,7 +27,11 @@ Public Class Class_Allgemein
         pth.AddLine(0, d - r, 0, r)
         pth.AddArc(0, 0, rounddiameter, rounddiameter, 180, 90)
 
+        ' The path and the replaced region are released, as a new pair is made on each repaint.
+        Dim xregion_alt As Region = f.Region
         f.Region = New Region(pth)
+        If xregion_alt IsNot Nothing Then xregion_alt.Dispose()
+        pth.Dispose()
         ' WhiteSmoke pixels become see-through, so the two WhiteSmoke squares below cut the outer
         ' corners of the shadow free.
         f.TransparencyKey = Color.WhiteSmoke
@@ -40,12 +44,14 @@ Public Class Class_Allgemein
         '****************************************************unten********************************************************
         rect = New Rectangle(voffset_schatten, f.Height - voffset_schatten, f.Width, f.Height)
         Dim lgb As New Drawing2D.LinearGradientBrush(rect, Color.DarkGray, Color.WhiteSmoke, Drawing2D.LinearGradientMode.Vertical)
+        lgb.Dispose()
         ' The strip starts voffset_schatten in from the left, so the transparent square at the
         ' lower left stays uncovered.
         e.Graphics.FillRectangle(Brushes.DarkGray, rect)
         '****************************************************rechts*******************************************************
         rect = New Rectangle(f.Width - voffset_schatten, voffset_schatten, f.Width, f.Height)
         lgb = New Drawing2D.LinearGradientBrush(rect, Color.DarkGray, Color.WhiteSmoke, Drawing2D.LinearGradientMode.Horizontal)
+        lgb.Dispose()
         e.Graphics.FillRectangle(Brushes.DarkGray, rect)
 
     End Sub

@@ -369,6 +369,7 @@ Public Class Einstellungen_backup
             g.DrawLine(pen, 0, 35, 900, 35)
 
         End If
+        pen.Dispose()
 
     End Sub
 
@@ -485,6 +486,8 @@ Public Class Einstellungen_backup
                     f_einstellungen_backup_db = New Einstellungen_backup_db
 
                     Dim tt As New ToolTip()
+                    ' The tooltip goes with the picker it belongs to.
+                    AddHandler f_einstellungen_backup_db.Disposed, Sub() tt.Dispose()
                     With f_einstellungen_backup_db
                         tt.SetToolTip(.Database_cbo, "Datenbank wählen")
                         tt.SetToolTip(.Button1, "Übernehmen")

@@ -28,7 +28,7 @@ Public Class class_h_file
             result = False
             Class_h.error_description = Err.Description
             If xsilent = False Then
-                MsgBox("Beim Kopieren der Datei '" & xdatei_source & "' nach '" & xdatei_destination & "' ist ein Fehler aufgetreten (" & Err.Description & ").", vbCritical + vbOK + vbDefaultButton1, xcaption)
+                MsgBox("Beim Kopieren der Datei '" & xdatei_source & "' nach '" & xdatei_destination & "' ist ein Fehler aufgetreten (" & Err.Description & ").", vbCritical + vbOKOnly + vbDefaultButton1, xcaption)
             End If
             If xlog Then
                 Class_h_log.write_log(vlog_eventlog, vlog_file, vlog_table, True, "file.copy()", xdatei_source & " -> " & xdatei_destination, Err.Description)
@@ -60,17 +60,17 @@ Public Class class_h_file
     End Function
 
     ''' <summary>
-    ''' Example: 512,000 bytes gives "500 kB" and 5,242,880 bytes gives "5.0 MB". A zero size, which
-    ''' includes unreadable files, gives "".
+    ''' Example: 512,000 bytes gives "500 kB", 300 bytes "1 kB" (kB are rounded up) and 5,242,880
+    ''' bytes gives "5.0 MB". A zero size, which includes unreadable files, gives "".
     ''' </summary>
     Public Function size_get_to_text(ByVal xdatei As String) As String
-        Dim xsize_get = size_get(xdatei)
+        Dim xsize_get As Double = size_get(xdatei)
         xsize_get = xsize_get / 1024
         If xsize_get < 1024 Then
             If xsize_get = 0 Then
                 size_get_to_text = ""
             Else
-                size_get_to_text = xsize_get & " kB"
+                size_get_to_text = Math.Ceiling(xsize_get) & " kB"
             End If
         Else
             size_get_to_text = Format(xsize_get / 1024, "0.0") & " MB"
