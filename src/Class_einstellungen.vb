@@ -40,9 +40,9 @@ Public Class Class_einstellungen
                 MsgBox("Beim Laden des Backup-Eintrags ist ein Fehler aufgetreten (" & Class_h.error_description & ").", vbCritical, vcaption)
                 Exit Sub
             End If
-            Dim v_array As String = ""
+            Dim v_error As String = ""
             If Class_h_Form.dt_load(f_einstellungen_backup, dt_backup_einstellungen, -1,
-            "Typ;WindowsAuthentication;Backup_Database;Backup_Logfiles;Port;", False, "Eintrag bearbeiten", v_array) = False Then
+            "Typ;WindowsAuthentication;Backup_Database;Backup_Logfiles;Port;", False, "Eintrag bearbeiten", v_error) = False Then
                 Exit Sub
             End If
             With f_einstellungen_backup.Backup_Filename_delete_after_hours
@@ -85,14 +85,14 @@ Public Class Class_einstellungen
         End If
         ' Runs after the radio buttons are set, because the enabled fields and the retention range
         ' depend on them.
-        einstelllungen_backup_view()
+        einstellungen_backup_view()
         f_einstellungen_backup.Show()
     End Sub
     ''' <summary>
     ''' Syncs the editor with its radio buttons. An error is ignored and leaves the remaining
     ''' controls unchanged.
     ''' </summary>
-    Sub einstelllungen_backup_view()
+    Sub einstellungen_backup_view()
         Try
             If f_einstellungen_backup.Anmeldung_windows_rb.Checked = True Then
                 f_einstellungen_backup.SQL_User.Enabled = False

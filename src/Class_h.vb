@@ -153,7 +153,7 @@ Public Class Class_h
             Dim xdoc As New Xml.XmlDocument
             Dim xparent, xattrib As Xml.XmlNode
             Dim v_pos As Integer
-            Dim v_w As Boolean = False
+            Dim v_gefunden As Boolean = False
             'baum root/parent
             xparent = xdoc.CreateNode(Xml.XmlNodeType.Element, "ScheissXML", "")
 
@@ -169,7 +169,7 @@ Public Class Class_h
                     xattrib = xdoc.CreateNode(Xml.XmlNodeType.Attribute, v_value, "")
                     If v_value = xeintrag Then
                         v_value = xwert_neu
-                        v_w = True
+                        v_gefunden = True
                     Else
                         ' Text after "=" is kept untrimmed.
                         v_value = Mid(v_zeile, v_pos + 1)
@@ -182,7 +182,7 @@ Public Class Class_h
                 End If
             Loop
 
-            If v_w = False Then
+            If v_gefunden = False Then
                 xattrib = xdoc.CreateNode(Xml.XmlNodeType.Attribute, xeintrag, "")
                 xattrib.Value = xwert_neu
                 xparent.Attributes.Append(xattrib)

@@ -31,7 +31,7 @@ Public Class Einstellungen_backup
             ' Focused is true only when the user clicked this button. Checked changes made by code
             ' while the form is being filled therefore do not trigger a view refresh.
             If Anmeldung_windows_rb.Focused = True Then
-                cl_e.einstelllungen_backup_view()
+                cl_e.einstellungen_backup_view()
             End If
 
         Catch ex As Exception
@@ -47,7 +47,7 @@ Public Class Einstellungen_backup
             Dim cl_e As New Class_einstellungen
 
             If Anmeldung_user_rb.Focused = True Then
-                cl_e.einstelllungen_backup_view()
+                cl_e.einstellungen_backup_view()
             End If
 
         Catch ex As Exception
@@ -56,13 +56,13 @@ Public Class Einstellungen_backup
 
     End Sub
 
-    Private Sub Database_rb_CheckedChanged_1(sender As Object, e As EventArgs) Handles Database_rb.CheckedChanged
+    Private Sub Database_rb_CheckedChanged(sender As Object, e As EventArgs) Handles Database_rb.CheckedChanged
 
         Try
             Dim cl_e As New Class_einstellungen
 
             If Database_rb.Focused = True Then
-                cl_e.einstelllungen_backup_view()
+                cl_e.einstellungen_backup_view()
             End If
 
         Catch ex As Exception
@@ -77,7 +77,7 @@ Public Class Einstellungen_backup
             Dim cl_e As New Class_einstellungen
 
             If Database_all_rb.Focused = True Then
-                cl_e.einstelllungen_backup_view()
+                cl_e.einstellungen_backup_view()
             End If
 
         Catch ex As Exception
@@ -90,7 +90,7 @@ Public Class Einstellungen_backup
     Private Sub save_btn_Click(sender As Object, e As EventArgs) Handles save_btn.Click
 
         Dim ctrl As Control
-        Dim error_txt As String
+        Dim error_txt As String = ""
         Dim feldname As String
 
         Dim cl_e As New Class_einstellungen
@@ -202,11 +202,10 @@ Public Class Einstellungen_backup
 
             ' WindowsAuthentication, Backup_Database, Backup_Logfiles and
             ' Backup_Filename_delete_after_hours from this list are set explicitly after dt_save.
-            Dim feld_textbox As String = "Typ;WindowsAuthentication;Backup_Database;Backup_Logfiles;Port;Backup_Filename_delete_after_hours"
+            Dim feld_ausnahmen As String = "Typ;WindowsAuthentication;Backup_Database;Backup_Logfiles;Port;Backup_Filename_delete_after_hours"
 
-            Dim error_nr As String = ""
-            If Not dt_save(Me, dt_backup_einstellungen, -1, feld_textbox, False, "Speichern", error_nr) Then
-                cl_e.backup_status_show(error_nr, True)
+            If Not dt_save(Me, dt_backup_einstellungen, -1, feld_ausnahmen, False, "Speichern", error_txt) Then
+                cl_e.backup_status_show(error_txt, True)
                 Exit Sub
             End If
 
@@ -275,17 +274,17 @@ Public Class Einstellungen_backup
             Timer_status_ausblenden.Interval = 15 ' Dauer bis zum Ausblenden ändern
 
             ' Int-Variable für die Farben deklarieren und Startwert zuweisen = aktuelle Farbe(n) des Labels auslesen
-            Dim ForeColor_a As Integer = Me.status.ForeColor.R
-            Dim ForeColor_b As Integer = Me.status.ForeColor.G
-            Dim ForeColor_c As Integer = Me.status.ForeColor.B
+            Dim ForeColor_r As Integer = Me.status.ForeColor.R
+            Dim ForeColor_g As Integer = Me.status.ForeColor.G
+            Dim ForeColor_b As Integer = Me.status.ForeColor.B
 
             ' Farbe jedes Intervalls erhöhen
-            ForeColor_c = ForeColor_c + 5 ' Zahlenwert nach belieben ändern
-            ForeColor_a = ForeColor_a + 5
             ForeColor_b = ForeColor_b + 5 ' Zahlenwert nach belieben ändern
+            ForeColor_r = ForeColor_r + 5
+            ForeColor_g = ForeColor_g + 5 ' Zahlenwert nach belieben ändern
 
             ' Abfrage, ob Farbwert schon 255 beträgt. wenn ja (& nicht oder) den Timer stoppen, Text löschen und Farben zurücksetzen
-            If ForeColor_c >= 255 And ForeColor_b >= 255 And ForeColor_a >= 255 Then
+            If ForeColor_b >= 255 And ForeColor_g >= 255 And ForeColor_r >= 255 Then
                 Timer_status_ausblenden.Enabled = False
                 status.Text = ""
                 Application.DoEvents()
@@ -293,20 +292,20 @@ Public Class Einstellungen_backup
             Else
 
                 ' Abfrage, ob Wert >= 255,  wenn ja, dann Wert = 255 (wichtig für die Funktion "Fade.Out")
-                If ForeColor_c > 255 Then
-                    ForeColor_c = 255
-                End If
-
-                If ForeColor_a > 255 Then
-                    ForeColor_a = 255
-                End If
-
                 If ForeColor_b > 255 Then
                     ForeColor_b = 255
                 End If
 
+                If ForeColor_r > 255 Then
+                    ForeColor_r = 255
+                End If
+
+                If ForeColor_g > 255 Then
+                    ForeColor_g = 255
+                End If
+
                 ' Farbe den Labels wieder zuweisen & dabei die erhöhte Farben noch transparent schalten
-                status.ForeColor = Color.FromArgb(0, ForeColor_a, ForeColor_b, ForeColor_c)
+                status.ForeColor = Color.FromArgb(0, ForeColor_r, ForeColor_g, ForeColor_b)
                 Application.DoEvents()
             End If
 
@@ -535,7 +534,7 @@ Public Class Einstellungen_backup
         If delete_day_rb.Checked = False Then Exit Sub
 
         Dim cl_e As New Class_einstellungen
-        cl_e.einstelllungen_backup_view()
+        cl_e.einstellungen_backup_view()
 
         If delete_day_rb.Checked = True AndAlso Backup_Filename_delete_after_hours.Value <> 0 Then
 
@@ -560,7 +559,7 @@ Public Class Einstellungen_backup
         If delete_hour_rb.Checked = False Then Exit Sub
 
         Dim cl_e As New Class_einstellungen
-        cl_e.einstelllungen_backup_view()
+        cl_e.einstellungen_backup_view()
 
 
         If delete_hour_rb.Checked = True AndAlso Backup_Filename_delete_after_hours.Value <> 0 Then

@@ -6,7 +6,7 @@ Public Class Einstellungen_backup_db
         f_einstellungen_backup.Database_rb.Checked = True
 
         Dim cl_e As New Class_einstellungen
-        cl_e.einstelllungen_backup_view()
+        cl_e.einstellungen_backup_view()
 
         Me.Close()
 

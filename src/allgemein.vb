@@ -952,7 +952,7 @@ Module allgemein
         Dim rowview As New DataView
         Dim row As DataRow
 
-        Dim vfunction_return As Boolean
+        Dim vfehler As Boolean
 
         Dim oShell As Object
 
@@ -1053,7 +1053,7 @@ Module allgemein
                     vstyle_ok = "<span class =""error"">"
                     vstyle_ok_f = "<span class =""error_f"">"
                     ' Any failed row turns the subject into FEHLER and is passed on to send_mail.
-                    vfunction_return = True
+                    vfehler = True
                 Else
                     vstyle_ok = "<span class =""OK"">"
                     vstyle_ok_f = "<span class =""OK_f"">"
@@ -1186,14 +1186,14 @@ Module allgemein
 
             ' Subjekt
             Dim vsubjekt As String
-            If vfunction_return = True Then
+            If vfehler = True Then
                 vsubjekt = "SQL Backup: FEHLER"
             Else
                 vsubjekt = "SQL Backup: OK"
             End If
 
             ' MAil senden
-            v_retval = h.send_mail("", "", "", "", vsubjekt, True, html, vfunction_return)
+            v_retval = h.send_mail("", "", "", "", vsubjekt, True, html, vfehler)
 
         Catch ex As Exception
 
