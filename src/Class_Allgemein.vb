@@ -1,5 +1,3 @@
-Imports System.Net.Mail
-
 ''' <summary>
 ''' Form helpers shared by the settings screens.
 ''' </summary>
@@ -10,7 +8,7 @@ Public Class Class_Allgemein
     ''' draws on e.Graphics.
     ''' </summary>
     Public Sub form_rounded_corners(ByVal f As Form, ByVal r As Integer, e As System.Windows.Forms.PaintEventArgs)
-        Dim rect As New Rectangle(0, 0, f.Width, f.Height - 70)
+        Dim rect As Rectangle
         Dim pth As New Drawing2D.GraphicsPath
         Dim d As Integer = f.Height
         Dim w As Integer = f.Width
@@ -43,15 +41,11 @@ Public Class Class_Allgemein
         '*****************************************************************************************************************
         '****************************************************unten********************************************************
         rect = New Rectangle(voffset_schatten, f.Height - voffset_schatten, f.Width, f.Height)
-        Dim lgb As New Drawing2D.LinearGradientBrush(rect, Color.DarkGray, Color.WhiteSmoke, Drawing2D.LinearGradientMode.Vertical)
-        lgb.Dispose()
         ' The strip starts voffset_schatten in from the left, so the transparent square at the
         ' lower left stays uncovered.
         e.Graphics.FillRectangle(Brushes.DarkGray, rect)
         '****************************************************rechts*******************************************************
         rect = New Rectangle(f.Width - voffset_schatten, voffset_schatten, f.Width, f.Height)
-        lgb = New Drawing2D.LinearGradientBrush(rect, Color.DarkGray, Color.WhiteSmoke, Drawing2D.LinearGradientMode.Horizontal)
-        lgb.Dispose()
         e.Graphics.FillRectangle(Brushes.DarkGray, rect)
 
     End Sub

@@ -1,5 +1,3 @@
-Imports System.Net.Mail
-Imports System.Drawing.Drawing2D
 ''' <summary>
 ''' Opens and refreshes the settings window and the backup job editor.
 ''' </summary>

@@ -1,5 +1,3 @@
-Imports System.Drawing.Printing
-Imports System.Net.NetworkInformation
 ''' <summary>
 ''' Shared helpers. Failures are stored in the process-wide error_description instead of being
 ''' thrown, so callers clear it before a call and check it afterwards.
@@ -23,10 +21,9 @@ Public Class Class_h
     Public Shared Function shell_run_short(ByVal xprogramm As String, ByVal xsilent As Boolean, ByVal xcaption As String) As Boolean
         Dim v_results As Boolean = False
         Try
-            Dim ps As New System.Diagnostics.Process()
-            ' Process.Start(String) is Shared, so the file is opened through the shell and
-            ' documents or URLs start in their associated program.
-            ps.Start(xprogramm)
+            ' The file is opened through the shell, so documents or URLs start in their
+            ' associated program.
+            Process.Start(xprogramm)
             v_results = True
         Catch ex As Exception
             error_description = Err.Description

@@ -22,7 +22,6 @@ Public Class Class_h_db_sql_server
             oleDb_Con.ConnectionString = Class_h_db.ConnectionString(2, xserver, xinstance, xdb, xuser, xpwd)
             oleDb_Con.Open()
 
-            oledb_command = New OleDbCommand
             oledb_command.Connection = oleDb_Con
             oledb_command.CommandType = CommandType.StoredProcedure
             oledb_command.CommandText = "sp_databases"
@@ -58,7 +57,6 @@ Public Class Class_h_db_sql_server
             oleDb_Con.ConnectionString = Class_h_db.ConnectionString(2, xserver, xinstance, xdb, xuser, xpwd)
             oleDb_Con.Open()
 
-            oledb_command = New OleDbCommand
             oledb_command.Connection = oleDb_Con
             oledb_command.CommandText = "dbcc sqlperf(logspace)"
             Dim oleDbDataReader As OleDbDataReader = oledb_command.ExecuteReader()
@@ -105,7 +103,6 @@ Public Class Class_h_db_sql_server
             oleDb_Con.ConnectionString = Class_h_db.ConnectionString(2, xserver, xinstance, "master", xuser, xpwd)
             oleDb_Con.Open()
 
-            oledb_command = New OleDbCommand
             oledb_command.Connection = oleDb_Con
             oledb_command.CommandText = "SELECT recovery_model_desc FROM sys.databases where name = ?"
             ' OLE DB binds ? placeholders by position; the "@name" label does not matter, only the
@@ -136,7 +133,6 @@ Public Class Class_h_db_sql_server
         Try
             oleDb_Con.ConnectionString = Class_h_db.ConnectionString(2, xserver, xinstance, "", xuser, xpwd)
             oleDb_Con.Open()
-            oledb_command = New OleDbCommand
             oledb_command.CommandText = "Select @@Version"
             oledb_command.Connection = oleDb_Con
             If IsDBNull(oledb_command.ExecuteScalar) Then
@@ -292,9 +288,7 @@ Public Class Class_h_db_sql_server
             oleDb_Con.ConnectionString = Class_h_db.ConnectionString(2, xserver, xinstance, "", xuser, xpwd)
             oleDb_Con.Open()
 
-            oledb_command = New OleDbCommand
             oledb_command.Connection = oleDb_Con
-            oledb_command.CommandType = CommandType.StoredProcedure
             oledb_command.CommandType = CommandType.StoredProcedure
             ' Only @objname is supplied; it goes in as the procedure's first argument by position.
             oledb_command.Parameters.AddWithValue("@objname", xdb)
@@ -329,7 +323,6 @@ Public Class Class_h_db_sql_server
             oleDb_Con.ConnectionString = Class_h_db.ConnectionString(2, xserver, xinstance, "", xuser, xpwd)
             oleDb_Con.Open()
 
-            oledb_command = New OleDbCommand
             oledb_command.Connection = oleDb_Con
             oledb_command.CommandType = CommandType.StoredProcedure
 
@@ -368,7 +361,6 @@ Public Class Class_h_db_sql_server
             oleDb_Con.ConnectionString = Class_h_db.ConnectionString(2, xserver, xinstance, xdb, xuser, xpwd)
             oleDb_Con.Open()
 
-            oledb_command = New OleDbCommand
             oledb_command.Connection = oleDb_Con
             oledb_command.CommandType = CommandType.StoredProcedure
             oledb_command.CommandText = "sp_tables"
@@ -402,7 +394,6 @@ Public Class Class_h_db_sql_server
             oleDb_Con.ConnectionString = Class_h_db.ConnectionString(2, xserver, xinstance, xdb, xuser, xpwd)
             oleDb_Con.Open()
 
-            oledb_command = New OleDbCommand
             oledb_command.Connection = oleDb_Con
             oledb_command.CommandType = CommandType.StoredProcedure
 
@@ -428,14 +419,12 @@ Public Class Class_h_db_sql_server
     ''' through table_size, and any failure returns Nothing for the whole list.
     ''' </summary>
     Public Shared Function list_tables_with_size(ByVal xserver As String, xinstance As String, ByVal xdb As String, ByVal xuser As String, ByVal xpwd As String) As DataTable
-        Dim oledb_command As New System.Data.OleDb.OleDbCommand
         Dim sql_result As DataTable = Nothing
 
-        Dim oleDb_Con As OleDbConnection = New OleDbConnection()
         Try
-            Dim xtable_source As New DataTable
-            Dim xtable_result As New DataTable
-            Dim xcolumn As New DataColumn
+            Dim xtable_source As DataTable
+            Dim xtable_result As DataTable
+            Dim xcolumn As DataColumn
 
             ' If list_tables fails it returns Nothing, and the next Columns.Add throws into the
             ' Catch below.
@@ -478,7 +467,6 @@ Public Class Class_h_db_sql_server
             Class_h_log.write_log(vlog_eventlog, vlog_file, vlog_table, True, "SQL_Server", "list_tables_with_size()", Err.Description)
             Class_h.error_description = Err.Description
             sql_result = Nothing
-            oleDb_Con.Close()
         End Try
 
         Return sql_result

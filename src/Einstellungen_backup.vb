@@ -1,7 +1,3 @@
-Imports System.Reflection.Emit
-Imports System.Security.AccessControl
-Imports System.Data.OleDb
-
 Public Class Einstellungen_backup
     Private Sub Backup_Folder_btn_Click(sender As Object, e As EventArgs) Handles Backup_Folder_btn.Click
 
@@ -224,9 +220,6 @@ Public Class Einstellungen_backup
 
             End If
 
-
-            nd = Nothing
-
             ' "all" marks the all-databases option. With a single database, the Database column
             ' keeps whatever dt_save wrote.
             If Database_all_rb.Checked = True Then dt_backup_einstellungen.Rows(0)("Database") = "all"
@@ -363,11 +356,8 @@ Public Class Einstellungen_backup
         Dim g As Graphics = e.Graphics
 
         ' Linien
-        If True Then
-            g.DrawLine(pen, 0, 380, 900, 380)
-            g.DrawLine(pen, 0, 35, 900, 35)
-
-        End If
+        g.DrawLine(pen, 0, 380, 900, 380)
+        g.DrawLine(pen, 0, 35, 900, 35)
         pen.Dispose()
 
     End Sub
@@ -457,10 +447,9 @@ Public Class Einstellungen_backup
             ' DoEvents lets the wait cursor appear before list_db blocks the UI thread.
             Me.Cursor = Cursors.WaitCursor
             Application.DoEvents()
-            Dim cmd As New OleDbCommand
 
             Try
-                Dim dt_db As New DataTable
+                Dim dt_db As DataTable
 
                 ' list_db reports failure through error_description rather than an exception, so
                 ' the value is reset first.

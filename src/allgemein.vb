@@ -264,7 +264,6 @@ Module allgemein
             ' Rows still marked ALL at this point were not expanded and are not backed up;
             ' create_eventlog still reports them.
             If LCase(h_db.nz(dt_backup, r, "Database", "ALL")) <> "all" Then
-                Dim row As DataRow = dt_backup.Rows(r)
                 backup_01(r)
 
             End If
@@ -410,7 +409,7 @@ Module allgemein
 
                     End Try
 
-                    Dim cmd As New OleDb.OleDbCommand
+                    Dim cmd As OleDb.OleDbCommand
                     Dim ds As OleDb.OleDbDataReader
 
                     ' zuerst die Datenbanken ermitteln
@@ -542,8 +541,6 @@ Module allgemein
     ''' shows the message and returns without contacting the server.
     ''' </summary>
     Sub backup_01(ByVal xrow As Integer)
-
-        Dim row As DataRow = dt_backup.Rows(xrow)
 
         ' Backup-Server und Datenbank anzeigen (aktueller Backup-Server)
 
@@ -768,11 +765,10 @@ Module allgemein
         End Try
 
 
-        Dim cmd As New OleDb.OleDbCommand
+        Dim cmd As OleDb.OleDbCommand
         Dim ds As OleDb.OleDbDataReader
 
         ' Groesse anhand sp_helpdb
-        Dim x_dt_database As New DataTable
         Try
             cmd = New OleDb.OleDbCommand
             cmd.Connection = cn
@@ -918,7 +914,6 @@ Module allgemein
     ''' </summary>
     Sub create_eventlog()
 
-        Dim rowview As New DataView
         Dim rowbackup As DataRow
 
         ' Eventlog-Eintraege schreiben
@@ -949,7 +944,6 @@ Module allgemein
     Function create_mail() As Boolean
 
         Dim v_retval As Boolean = False
-        Dim rowview As New DataView
         Dim row As DataRow
 
         Dim vfehler As Boolean
