@@ -1128,7 +1128,7 @@ Module allgemein
                         ' nur 10 Eintraege
                         Dim e As Integer = 10
                         ' At most ten tables per database, fewer when the view holds fewer.
-                        If dv.Count < 10 Then e = dv.Count
+                        If dv.Count < e Then e = dv.Count
 
                         html = html & "<span class =""tab_u"">"
                         html = html & "Tabellen"

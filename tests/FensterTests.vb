@@ -1,7 +1,7 @@
 Imports System.Reflection
 
 ''' <summary>
-''' Main window, settings window and backup job editor with its database picker (jobs 5 to 7).
+''' Main window, settings window and backup job editor with its database picker.
 ''' </summary>
 Public Class FensterTests
     <Fact>

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The SQL Server helpers against MariaDB and the rules they rest on (job 8).
+''' The SQL Server helpers against MariaDB and the rules they rest on.
 ''' </summary>
 Public Class HilfsklassenTests
     <Fact>

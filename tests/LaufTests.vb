@@ -2,7 +2,7 @@ Imports System.Text.RegularExpressions
 Imports Mono.Data.Sqlite
 
 ''' <summary>
-''' Start, settings-file update, automatic run and report mail (jobs 1 to 4).
+''' Start, settings-file update, automatic run and report mail.
 ''' </summary>
 Public Class LaufTests
     Private ReadOnly exe As String = """" & GetType(Form1).Assembly.Location & """"
